@@ -788,9 +788,9 @@ Public Class mFrm集計合計
     Private Sub btnCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         MsgBox("処理中断が宣言されました.")
         gobjCommDB.psbログ出力("ユーザーキャンセルされました。")
-        ' gblnCancel stops the item loop after the current item.
+        ' gblnCancel stops the item loop after the current item, and Shown then closes the form. Closing
+        ' here would end the connection before the current item's query runs.
         gblnCancel = True
-        Me.Close()
     End Sub
 
     '/// 
@@ -1399,6 +1399,7 @@ Public Class mFrm集計合計
         mstrSQL_Group = ""                       ''グループ
         ''     
         ' 
+        Call subTable_Chk_Clear()
         Call subSITZT_基本()               ' * Group 基本項目 *
         Call subSITZT_Item(int取得)        ' * Item 項目数 *
         Call subSITZT_Where()              ' ** 抽出条件 **
