@@ -1,7 +1,3 @@
-Imports NUnit.Framework.Api
-Imports NUnit.Framework.Interfaces
-Imports NUnit.Framework.Internal
-
 ''' <summary>
 ''' Runs every test of this program and ends with the line "N passed, N failed". Helpers: a new
 ''' stand-in database per test, rows written into it, and a run of the form as a caller does it.
@@ -33,7 +29,6 @@ Module 共通
 
     ' A new Mate.db from the shipped schema, and no log.
     Friend Sub subDB作成()
-        SqliteConnection.ClearAllPools()
         IO.File.Delete(IO.Path.Combine(gstrDir, "Mate.db"))
         IO.File.Delete(gstrLog)
         Call subSQL(IO.File.ReadAllText(IO.Path.Combine(gstrDir, "schema.sql")))

@@ -19,7 +19,7 @@ Namespace System.Data.OracleClient
             Return New OracleDataReader(cmd.ExecuteReader())
         End Function
 
-        Friend Shared Function fncSqlite(ByVal strSQL As String) As String
+        Private Shared Function fncSqlite(ByVal strSQL As String) As String
             Dim dicOn As New Dictionary(Of String, String)
             ' The (+) conditions of one alias become the ON of a LEFT JOIN that takes the place of that
             ' alias's comma entry in FROM.
