@@ -1381,6 +1381,7 @@ Public Class mFrm集計合計
             gblnCancel = True
             gintRowCo = 0
             int件数 = -1
+            If myReader IsNot Nothing Then myReader.Close()
             Return int件数
         End Try
         myReader.Close()
@@ -2386,7 +2387,11 @@ Public Class mFrm集計合計
         Dim strItem As String
         Dim strNo As String
         Dim int As Integer
+        Dim strSUM As String = ""
         strItem = mstr取得(int取得)
+        ' Alone, the item lists the point rows, detail 16 first with no comma. With group keys the
+        ' columns follow the group columns and are summed per group.
+        If mintGROUP_Max >= 0 Then strSUM = "SUM"
         '
         For int = 1 To 30
             If gPara明細(int).blnGetFlag Then
@@ -2410,15 +2415,16 @@ Public Class mFrm集計合計
                     Case 14        '// 値引後計
                     Case 15        '// 送料
                     Case 16        '　  'P
-                        mstrSQL_Item &= "  NVL(A.DATA1  ,0 ) AS " & strNo '　  'P
+                        If mintGROUP_Max >= 0 Then mstrSQL_Item &= " ,"
+                        mstrSQL_Item &= "  " & strSUM & "(NVL(A.DATA1  ,0 )) AS " & strNo '　  'P
                     Case 17        '　  '客数
-                        mstrSQL_Item &= " ,NVL(A.DATA2  ,0 ) AS " & strNo '　  '客数
+                        mstrSQL_Item &= " ," & strSUM & "(NVL(A.DATA2  ,0 )) AS " & strNo '　  '客数
                     Case 18        '  '　　　　　　　　　　　　　　　（来店)
-                        mstrSQL_Item &= " ,NVL(A.DATA3  ,0 ) AS " & strNo '  '　　　　　　　　　　　　　　　（来店)
+                        mstrSQL_Item &= " ," & strSUM & "(NVL(A.DATA3  ,0 )) AS " & strNo '  '　　　　　　　　　　　　　　　（来店)
                     Case 19        '' 　　　　　　　　　　　　　　　（行数)
-                        mstrSQL_Item &= " ,NVL(A.DATA4  ,0 ) AS " & strNo '' 　　　　　　　　　　　　　　　（行数)
+                        mstrSQL_Item &= " ," & strSUM & "(NVL(A.DATA4  ,0 )) AS " & strNo '' 　　　　　　　　　　　　　　　（行数)
                     Case 20        ''' 　　　　　　　　　　　　　　　(点数)
-                        mstrSQL_Item &= " ,NVL(A.DATA5  ,0 ) AS " & strNo ''' 　　　　　　　　　　　　　　　(点数)
+                        mstrSQL_Item &= " ," & strSUM & "(NVL(A.DATA5  ,0 )) AS " & strNo ''' 　　　　　　　　　　　　　　　(点数)
                     Case 21           'SMの売上
                     Case 22           'SHの売上
                     Case 23           'SNの売上
@@ -2510,14 +2516,15 @@ Public Class mFrm集計合計
                 Select Case int
                     ' DECODE without a default gives NULL for every other KUBN, and
                     ' COUNT(DISTINCT) skips NULLs, so each term counts distinct customers within
-                    ' one KUBN only. Example: customers 7 and 8 under KUBN 1, customer 8 under
-                    ' KUBN 11 and none under 12 or 2 give 2 - 1 = 1.
+                    ' one KUBN only. Sales (KUBN 1, 2) are added and their returns (11, 12)
+                    ' subtracted. Example: customers 7 and 8 under KUBN 1, customer 9 under KUBN 2
+                    ' and customer 8 under KUBN 11 give 2 + 1 - 1 = 2.
                     Case 22 '区分
                         ''1+
                         mstrSQL_Item &= " , + NVL(COUNT(DISTINCT (DECODE(A.KUBN,1,A.KYAKU))),0)  "
-                        mstrSQL_Item &= "   + NVL(COUNT(DISTINCT (DECODE(A.KUBN,12,A.KYAKU))),0)  "
+                        mstrSQL_Item &= "   + NVL(COUNT(DISTINCT (DECODE(A.KUBN,2,A.KYAKU))),0)  "
                         mstrSQL_Item &= "   - NVL(COUNT(DISTINCT (DECODE(A.KUBN,11,A.KYAKU))),0)  "
-                        mstrSQL_Item &= "   - NVL(COUNT(DISTINCT (DECODE(A.KUBN,2,A.KYAKU))),0) AS " & strNo
+                        mstrSQL_Item &= "   - NVL(COUNT(DISTINCT (DECODE(A.KUBN,12,A.KYAKU))),0) AS " & strNo
                 End Select
             End If
         Next
