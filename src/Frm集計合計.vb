@@ -105,8 +105,7 @@ Public Class mFrm集計合計
     Public gudtOutTable_5 As New DataTable
 
     ''' <summary>
-    ''' These constants also serve as array indexes for mstr基本, mstr明細 and mstr取得, and as loop
-    ''' limits, so changing one shifts those too.
+    ''' The gPara基本 item numbers. C_商品 is also the last group position that subPara_new resets.
     ''' </summary>
     Private Const C_日付 As Integer = 1
     Private Const C_時間 As Integer = 2
@@ -677,12 +676,11 @@ Public Class mFrm集計合計
         mstr基本(7) = "GSIIRE"
         mstr基本(8) = "      "
         mstr基本(9) = "      "
-        ' C_商品, C_客層 and C_酒級 serve here only as the indexes 10, 13 and 14.
-        mstr基本(C_商品) = "      "
+        mstr基本(10) = "      "
         mstr基本(11) = "GTANTO"
         mstr基本(12) = "GKAYKU"
-        mstr基本(C_客層) = "GKYKSO"
-        mstr基本(C_酒級) = "      "
+        mstr基本(13) = "GKYKSO"
+        mstr基本(14) = "      "
         mstr基本(15) = "GREG"
         mstr基本(16) = "GDENP"
         mstr基本(17) = "      "                   '追加 2010/05/08
@@ -707,11 +705,11 @@ Public Class mFrm集計合計
         mstr明細(7) = "_NEBKS"
         mstr明細(8) = "_OTAXT"
         mstr明細(9) = "_ITAXT"
-        mstr明細(C_商品) = "_HTAXT"
+        mstr明細(10) = "_HTAXT"
         mstr明細(11) = "_OTAX"
         mstr明細(12) = "_ITAX"
-        mstr明細(C_客層) = "_DKEIN"
-        mstr明細(C_酒級) = "_SNEBK"
+        mstr明細(13) = "_DKEIN"
+        mstr明細(14) = "_SNEBK"
         mstr明細(15) = "_SOURYO"
         mstr明細(16) = "_ZPOINT"
         mstr明細(17) = "_APOINT"
@@ -739,11 +737,11 @@ Public Class mFrm集計合計
         mstr取得(7) = "URI_T3"
         mstr取得(8) = "URI_T4"
         mstr取得(9) = "URI_T5"
-        mstr取得(C_商品) = "URI_T6"
+        mstr取得(10) = "URI_T6"
         mstr取得(11) = "URI_T7"
         mstr取得(12) = "URI_T8"
-        mstr取得(C_客層) = "URI_T9"
-        mstr取得(C_酒級) = "URI_T10"
+        mstr取得(13) = "URI_T9"
+        mstr取得(14) = "URI_T10"
         mstr取得(15) = "     "  '//sOURYO
         mstr取得(16) = "URI_P"               'P
         mstr取得(17) = "URI_KYAKU"   '来客数
@@ -830,7 +828,7 @@ Public Class mFrm集計合計
             gParaソート(intNo).intSort_Type = 0
         Next
 
-        For intNo = 1 To C_商品
+        For intNo = 1 To 10
             gParaヒント(intNo).strHinto = ""
         Next
 
@@ -1316,8 +1314,7 @@ Public Class mFrm集計合計
     '/// テーブル追加チェック 初期化
     Private Sub subTable_Chk_Clear()
         Dim intI As Integer
-        ' The shown code sets only flags 4, 5 and 7, and all of them fall within 1 to C_商品.
-        For intI = 1 To C_商品
+        For intI = 1 To 10
             blnTable(intI) = False
         Next
     End Sub
