@@ -845,17 +845,16 @@ Public Class mFrm集計合計
     Private Sub sub顧客CCD_TO_CD()
         Dim lngFromCD As Long
         Dim lngToCD As Long
-        Const int顧客 As Integer = C_顧客
 
         ' Runs only when the customer filter is on. The range is entered as CCD and is replaced in
         ' place by CD. A code with no KMF match (CD 0) keeps its entered value. Because gPara基本
         ' itself is overwritten, this must run once, before the queries read the range.
-        If gPara基本(int顧客).blnWhereFlag = False Then
+        If gPara基本(C_顧客).blnWhereFlag = False Then
             Exit Sub
         End If
 
-        lngFromCD = gPara基本(int顧客).lngFrom
-        lngToCD = gPara基本(int顧客).lngTo
+        lngFromCD = gPara基本(C_顧客).lngFrom
+        lngToCD = gPara基本(C_顧客).lngTo
         With mobjKMF
             .mintKaisya = gintIni会社
             .sub顧客_Clear_All()
@@ -879,8 +878,8 @@ Public Class mFrm集計合計
                 lngToCD = gPara基本(C_顧客).lngTo
             End If
         End With
-        gPara基本(int顧客).lngFrom = lngFromCD
-        gPara基本(int顧客).lngTo = lngToCD
+        gPara基本(C_顧客).lngFrom = lngFromCD
+        gPara基本(C_顧客).lngTo = lngToCD
     End Sub
 #End Region
 
@@ -1005,7 +1004,7 @@ Public Class mFrm集計合計
             ' Key columns are Long with default 0 and are named by mstr基本, the same names the SQL
             ' uses as aliases.
             dt_matrix(int) = mdtb合計.Columns.Add(mstr基本(int基本), GetType(Long))
-            mdtb合計.Columns((mstr基本(int基本))).DefaultValue = 0
+            mdtb合計.Columns(mstr基本(int基本)).DefaultValue = 0
             If int = 0 Then
                 strSORT &= mstr基本(int基本)
             Else
@@ -1034,13 +1033,13 @@ Public Class mFrm集計合計
                     If gPara明細(int明細).blnGetFlag Then
                         Dim str名称 As String = mstr取得(int基本) & mstr明細(int明細)
                         mdtb合計.Columns.Add(str名称, GetType(Long))
-                        mdtb合計.Columns((str名称)).DefaultValue = 0
+                        mdtb合計.Columns(str名称).DefaultValue = 0
                         ''項目41以降は合計　＋・－の計算式
                         If int基本 > 40 Then
                             ' Total columns are computed by DataColumn.Expression and are never
                             ' filled by a query. The formula is set later in subDtb_Total, once
                             ' every column it names exists.
-                            mdtb合計.Columns((str名称)).Expression = ""
+                            mdtb合計.Columns(str名称).Expression = ""
                         End If
                     End If
                 Next
@@ -1260,9 +1259,8 @@ Public Class mFrm集計合計
                     Case 40 ''自項目
                 End Select
 
-                Dim int件数 As Integer
                 ' A failure is reported only through gblnCancel, which is checked just below.
-                int件数 = fncDATA_Get()            '/// メインデータ取得処理
+                Call fncDATA_Get()            '/// メインデータ取得処理
 
             End If
             If gblnCancel = True Then
@@ -1322,18 +1320,16 @@ Public Class mFrm集計合計
 #Region "/// Groupリストの作成"
     '/// Groupリストの作成
     Private Sub subGROUP_Get()
-        Dim int順 As Integer
         Dim int基本 As Integer
 
-        For int順 = 1 To 25
-            int基本 = int順
+        For int基本 = 1 To 25
             ' 99 means the item is not a group key. Any other value is its 0-based GROUP BY
             ' position, and mintGroup maps that position back to the item number. Example: item 3
             ' with intGroup 0 and item 1 with intGroup 1 give mintGroup(0) = 3, mintGroup(1) = 1
             ' and mintGROUP_Max = 1. Positions must run from 0 without gaps, because every slot up
             ' to mintGROUP_Max is read as an item number.
             If gPara基本(int基本).intGroup <> 99 Then
-                mintGroup(gPara基本(int基本).intGroup) = int順
+                mintGroup(gPara基本(int基本).intGroup) = int基本
 
                 ' mintGROUP_Max only grows here, so it starts from -1 only if subPara_new ran
                 ' first. With no group keys it stays -1, and the loops over group positions do
@@ -1505,22 +1501,17 @@ Public Class mFrm集計合計
     '/// 項目集計（明細項目含む）
     Private Sub subSITZT_Item(ByVal int取得 As Integer)
         ' Items 21 to 24 choose the KUBN set; any other item adds no KUBN condition.
-        Select Case int取得
-            Case Else
-                If int取得 = 21 Then
-                    mstrSQL_Where &= "  AND A.KUBN IN ( 1 , 11 ) "
-                ElseIf int取得 = 22 Then
-                    mstrSQL_Where &= "  AND A.KUBN IN ( 2 , 12 )"
-                ElseIf int取得 = 23 Then
-                    mstrSQL_Where &= "  AND A.KUBN  = 3 "
-                ElseIf int取得 = 24 Then
-                    mstrSQL_Where &= "  AND A.KUBN  = 4 "
-                End If
+        If int取得 = 21 Then
+            mstrSQL_Where &= "  AND A.KUBN IN ( 1 , 11 ) "
+        ElseIf int取得 = 22 Then
+            mstrSQL_Where &= "  AND A.KUBN IN ( 2 , 12 )"
+        ElseIf int取得 = 23 Then
+            mstrSQL_Where &= "  AND A.KUBN  = 3 "
+        ElseIf int取得 = 24 Then
+            mstrSQL_Where &= "  AND A.KUBN  = 4 "
+        End If
 
-                subItemSITZT_通常(int取得)
-
-
-        End Select
+        subItemSITZT_通常(int取得)
     End Sub
 
 #Region " 売上項目 	通常項目"
@@ -1588,14 +1579,12 @@ Public Class mFrm集計合計
     ''' against 99999 there) and without the combined date-time range.
     ''' </summary>
     Private Sub subSITZT_Where()
-        Dim int As Integer
         Dim intNO As Integer
 
-        For int = 1 To 25
-            intNO = int
+        For intNO = 1 To 25
             If gPara基本(intNO).blnWhereFlag = True Then
 
-                Select Case int
+                Select Case intNO
                     Case 1  '日付
                         If gPara基本(intNO).lngFrom = gPara基本(intNO).lngTo Then
                             mstrSQL_Where &= "  AND  A.S_DATE = " & gPara基本(intNO).lngFrom
@@ -1929,15 +1918,13 @@ Public Class mFrm集計合計
 #End Region
 
     Private Sub subURTZT00_Where()
-        Dim int As Integer
         Dim intNO As Integer
         Dim 値１ As Long
         Dim 値２ As Long
 
-        For int = 1 To 25
-            intNO = int
+        For intNO = 1 To 25
             '時間帯
-            If gPara基本(intNO).intGroup <> 99 And int = C_時間帯 Then
+            If gPara基本(intNO).intGroup <> 99 And intNO = C_時間帯 Then
                 ' This is the only join condition for the F view that suburtzt00_基本 adds when 時間帯
                 ' is a group key. Both depend on the same grouping test, so F never appears
                 ' without it. It is an inner join: a row whose UTIME lies in no zone drops out,
@@ -1952,7 +1939,7 @@ Public Class mFrm集計合計
                 ' Equal bounds are tested first, so From = To = 0 filters on 0 instead of meaning
                 ' all. From 0 with To at or above the column's limit adds no condition. The limits
                 ' differ per column and per source table.
-                Select Case int
+                Select Case intNO
                     Case 1  '日付
                         ' When the time filter (item 2) is also on, the date range is applied
                         ' through the combined date-time comparison instead.
