@@ -1585,7 +1585,7 @@ Public Class mFrm集計合計
             If gPara基本(intNO).blnWhereFlag = True Then
 
                 Select Case intNO
-                    Case 1  '日付
+                    Case C_日付  '日付
                         If gPara基本(intNO).lngFrom = gPara基本(intNO).lngTo Then
                             mstrSQL_Where &= "  AND  A.S_DATE = " & gPara基本(intNO).lngFrom
                         ElseIf gPara基本(intNO).lngFrom = 0 And gPara基本(intNO).lngTo >= 99999999 Then
@@ -1594,7 +1594,7 @@ Public Class mFrm集計合計
                             mstrSQL_Where &= "  AND  A.S_DATE BETWEEN " & gPara基本(intNO).lngFrom & " AND " & gPara基本(intNO).lngTo
                         End If
 
-                    Case 2  '時間
+                    Case C_時間  '時間
 
                     Case C_店舗
                         If mblnTenpoFree = True Then
@@ -1612,7 +1612,7 @@ Public Class mFrm集計合計
                     Case 4  '歳台
                     Case 5  '年齢
                     Case 6  '年代
-                    Case 7  '仕入
+                    Case C_仕入  '仕入
                         If mblnSiireFree = True Then
                             mstrSQL_Where &= "  AND  A.SIIRE " & mstrWhereInSiire
                         Else
@@ -1629,7 +1629,7 @@ Public Class mFrm集計合計
                     Case 8  '出荷更正区分
                     Case 9  '相殺区分
                     Case 10  'ダミー
-                    Case 11  '担当者
+                    Case C_担当  '担当者
                         If gPara基本(intNO).lngFrom = gPara基本(intNO).lngTo Then
                             mstrSQL_Where &= "  AND  A.TANTO = " & gPara基本(intNO).lngFrom
                         ElseIf gPara基本(intNO).lngFrom = 0 And gPara基本(intNO).lngTo >= 9999999999999 Then
@@ -1638,12 +1638,12 @@ Public Class mFrm集計合計
                             mstrSQL_Where &= "  AND  A.TANTO BETWEEN " & gPara基本(intNO).lngFrom & " AND " & gPara基本(intNO).lngTo
                         End If
                     Case 12  '客層
-                    Case 13  '客層ランク
+                    Case C_客層  '客層ランク
                     Case 14  'ダミー
                     Case 15 'レシート番号
                     Case 16  '伝票区分
                     Case 17  'ダミー
-                    Case 18  '時間帯 
+                    Case C_時間帯  '時間帯 
                     Case C_予５
                     Case C_予６
                     Case 21
@@ -1940,10 +1940,10 @@ Public Class mFrm集計合計
                 ' all. From 0 with To at or above the column's limit adds no condition. The limits
                 ' differ per column and per source table.
                 Select Case intNO
-                    Case 1  '日付
+                    Case C_日付  '日付
                         ' When the time filter (item 2) is also on, the date range is applied
                         ' through the combined date-time comparison instead.
-                        If gPara基本(2).blnWhereFlag = True Then ''一つの条件で抽出時に　スキップ
+                        If gPara基本(C_時間).blnWhereFlag = True Then ''一つの条件で抽出時に　スキップ
                         ElseIf gPara基本(intNO).lngFrom = gPara基本(intNO).lngTo Then
                             mstrSQL_Where &= "  AND  A.S_DATE = " & gPara基本(intNO).lngFrom
                         ElseIf gPara基本(intNO).lngFrom = 0 And gPara基本(intNO).lngTo >= 99999999 Then
@@ -1952,15 +1952,15 @@ Public Class mFrm集計合計
                             mstrSQL_Where &= "  AND  A.S_DATE BETWEEN " & gPara基本(intNO).lngFrom & " AND " & gPara基本(intNO).lngTo
                         End If
 
-                    Case 2   '時間
+                    Case C_時間   '時間
                         ' The time filter takes effect only together with the date filter. Date
                         ' and time are packed as date * 1000000 + time, so UTIME must stay below
                         ' 1000000. Example: dates 3 to 4 and times 90000 to 170000 give BETWEEN
                         ' 3090000 AND 4170000. That is one continuous span, so rows on date 3
                         ' after 170000 are included.
-                        If gPara基本(1).blnWhereFlag = True Then
-                            値１ = gPara基本(1).lngFrom * 1000000 + gPara基本(intNO).lngFrom
-                            値２ = gPara基本(1).lngTo * 1000000 + gPara基本(intNO).lngTo
+                        If gPara基本(C_日付).blnWhereFlag = True Then
+                            値１ = gPara基本(C_日付).lngFrom * 1000000 + gPara基本(intNO).lngFrom
+                            値２ = gPara基本(C_日付).lngTo * 1000000 + gPara基本(intNO).lngTo
                             mstrSQL_Where &= "  AND  (A.S_DATE * 1000000) + A.UTIME  BETWEEN " & 値１ & " AND " & 値２
                         End If
 
@@ -1987,7 +1987,7 @@ Public Class mFrm集計合計
                     Case 8  '店
                     Case 9  '売上区分
                     Case 10  'ダミー
-                    Case 11  '担当者
+                    Case C_担当  '担当者
                         If gPara基本(intNO).lngFrom = gPara基本(intNO).lngTo Then
                             mstrSQL_Where &= "  AND  A.TANTO = " & gPara基本(intNO).lngFrom
                         ElseIf gPara基本(intNO).lngFrom = 0 And gPara基本(intNO).lngTo >= 9999999999999 Then
@@ -1995,7 +1995,7 @@ Public Class mFrm集計合計
                         Else
                             mstrSQL_Where &= "  AND  A.TANTO BETWEEN " & gPara基本(intNO).lngFrom & " AND " & gPara基本(intNO).lngTo
                         End If
-                    Case 12  '顧客
+                    Case C_顧客  '顧客
                         If gPara基本(intNO).lngFrom = gPara基本(intNO).lngTo Then
                             mstrSQL_Where &= "  AND  A.KYAKU = " & gPara基本(intNO).lngFrom
                         ElseIf gPara基本(intNO).lngFrom = 0 And gPara基本(intNO).lngTo >= 9999999999999 Then
@@ -2003,7 +2003,7 @@ Public Class mFrm集計合計
                         Else
                             mstrSQL_Where &= "  AND  A.KYAKU BETWEEN " & gPara基本(intNO).lngFrom & " AND " & gPara基本(intNO).lngTo
                         End If
-                    Case 13  '客層ランク
+                    Case C_客層  '客層ランク
                         If gPara基本(intNO).lngFrom = gPara基本(intNO).lngTo Then
                             mstrSQL_Where &= "  AND  A.KYKSO = " & gPara基本(intNO).lngFrom
                         ElseIf gPara基本(intNO).lngFrom = 0 And gPara基本(intNO).lngTo >= 999 Then
@@ -2438,7 +2438,7 @@ Public Class mFrm集計合計
         mstrSQL_From1 &= "   WHERE B.KAISYA = " & gintIni会社
         ' Uses the date To and customer From values whether or not their filter flags are set. The
         ' customer value is the one already converted by sub顧客CCD_TO_CD.
-        mstrSQL_From1 &= "     AND B.S_DATE < " & gPara基本(1).lngTo
+        mstrSQL_From1 &= "     AND B.S_DATE < " & gPara基本(C_日付).lngTo
         mstrSQL_From1 &= "     AND B.KYAKU  = " & gPara基本(C_顧客).lngFrom '顧客CCD
         mstrSQL_From1 &= "     AND B.DKUBN  = 28"
         mstrSQL_From1 &= "     AND B.DELDATE = 0"
